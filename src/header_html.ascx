@@ -1,0 +1,2 @@
+<%@ Control Language="VB" AutoEventWireup="false" Inherits="header_html" %>
+<head><title>Online Voting</title></head>

@@ -1,0 +1,3 @@
+Public Class left_menu
+    Inherits System.Web.UI.UserControl
+End Class
