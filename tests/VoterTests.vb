@@ -6,6 +6,22 @@ Public Class VoterTests
         Return Site.GetStringAsync(url).Result
     End Function
 
+    Private Shared Function Post(ByVal url As String, ByVal action As String, ByVal user As String, ByVal name As String, ByVal email As String) As HttpResponseMessage
+        Dim form As New Dictionary(Of String, String) From {{"action", action}, {"voter_user_name", user}, {"voter_name", name}, {"voter_email_id", email}}
+        Return Site.PostAsync(url, New FormUrlEncodedContent(form)).Result
+    End Function
+
+    ' adds a voter with a user name new to this run
+    Private Shared Function Add(ByRef user As String) As HttpResponseMessage
+        If user Is Nothing Then user = "v" & Guid.NewGuid().ToString("N").Substring(0, 10)
+        Return Post("add_edit_voters.aspx", "add", user, "Ann Lee", user & "@example.com")
+    End Function
+
+    Private Shared Sub AssertRedirect(ByVal response As HttpResponseMessage, ByVal msg As String)
+        Assert.Equal(HttpStatusCode.Found, response.StatusCode)
+        Assert.EndsWith("manage_voters.aspx?msg=" & msg, response.Headers.Location.ToString())
+    End Sub
+
     <Fact>
     Sub FormOpens()
         Dim html = Page("add_edit_voters.aspx")
@@ -15,4 +31,29 @@ Public Class VoterTests
         Next
     End Sub
 
+    <Fact>
+    Sub AddedVoterIsListedAndATakenUserNameIsRefused()
+        Dim user As String = Nothing
+        AssertRedirect(Add(user), "radd")
+        Assert.Contains("User Name is aleady present.please enter another name.", Add(user).Content.ReadAsStringAsync().Result)
+        Dim list = Page("manage_voters.aspx?msg=radd")
+        Assert.Contains("Voter added", list)
+        Assert.Single(Regex.Matches(list, ">" & user & "<"))
+    End Sub
+
+    <Fact>
+    Sub EditedVoterKeepsTheChanges()
+        Dim user As String = Nothing
+        Add(user)
+        Dim url = "add_edit_voters.aspx?action=edit&voter_id=" & Regex.Match(Page("manage_voters.aspx"), "voter_id=(\d+)"">" & user & "<").Groups(1).Value
+        Dim form = Page(url)
+        Assert.Contains("name=""action"" value=""edit""", form)
+        Assert.Contains("value=""Ann Lee""", form)
+        AssertRedirect(Post(url, "edit", user, "Bo & Ray", "bo@example.com"), "redit")
+        form = Page(url)
+        Assert.Contains("value=""Bo &amp; Ray""", form)
+        Assert.Contains("value=""bo@example.com""", form)
+        Assert.Contains("Voter updated", Page("manage_voters.aspx?msg=redit"))
+        Assert.Contains("name=""action"" value=""add""", Page("add_edit_voters.aspx?action=edit&voter_id=0"))
+    End Sub
 End Class
