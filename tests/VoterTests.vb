@@ -42,6 +42,17 @@ Public Class VoterTests
     End Sub
 
     <Fact>
+    Sub AddedVoterIsMailedALogin()
+        Dim user As String = Nothing
+        Add(user)
+        Dim mails = Directory.GetFiles(Environment.GetEnvironmentVariable("MAIL_DIR")).Select(AddressOf File.ReadAllText).Where(Function(m) m.Contains("X-Rcpt-Args: <" & user & "@example.com>")).ToArray()
+        Assert.Single(mails)
+        Assert.Contains("Subject: Login Information", mails(0))
+        Assert.Contains("User Name : <b>" & user & "</b>", mails(0))
+        Assert.Matches("Password : <b>\w{6}</b>", mails(0))
+    End Sub
+
+    <Fact>
     Sub EditedVoterKeepsTheChanges()
         Dim user As String = Nothing
         Add(user)
