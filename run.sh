@@ -37,7 +37,7 @@ PATH="$root/stubs:$PATH" fastcgi-mono-server4 /applications=/:"$root/src" /socke
 nginx -c "$root/var/nginx.conf" & pids+=($!)
 if [ "$1" = test ]; then
   until curl -fso /dev/null http://127.0.0.1:8080/add_edit_voters.aspx; do sleep 1; done
-  MAIL_DIR="$root/var/mail" dotnet test tests
+  MAIL_DIR="$root/var/mail" DB_FILE="$root/src/voting.mdb" dotnet test tests
 else
   wait
 fi

@@ -40,7 +40,7 @@ Public Class add_edit_voters
             sql(4) = " select count(*) from voter_master where voter_user_name=?"
             If Request.Form("action") = "add" Then
                 set_query_params(Request.Form("voter_user_name"))
-                If db_exec_scalar(sql(4)) = 1 Then
+                If db_exec_scalar(sql(4)) > 0 Then
                     mesg_out = "User Name is aleady present.please enter another name."
                 Else
                     Dim str_pass As String = generate_password(6)
@@ -143,7 +143,9 @@ Public Class add_edit_voters
             closeconn()
             Return tmp_int
         Catch ex As Exception
-
+            Throw
+        Finally
+            closeconn()
         End Try
     End Function
 
@@ -156,6 +158,7 @@ Public Class add_edit_voters
             closeconn()
             Return tmp_obj
         Catch ex As Exception
+            Throw
         Finally
             closeconn()
         End Try
@@ -180,6 +183,7 @@ Public Class add_edit_voters
             da.SelectCommand = comm
             da.Fill(dt)
         Catch ex As Exception
+            Throw
         End Try
     End Sub
 

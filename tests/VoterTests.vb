@@ -41,15 +41,31 @@ Public Class VoterTests
         Assert.Single(Regex.Matches(list, ">" & user & "<"))
     End Sub
 
+    Private Shared Function MailsTo(ByVal user As String) As String()
+        Return Directory.GetFiles(Environment.GetEnvironmentVariable("MAIL_DIR")).Select(AddressOf File.ReadAllText).Where(Function(m) m.Contains("X-Rcpt-Args: <" & user & "@example.com>")).ToArray()
+    End Function
+
+    Private Shared Sub Sqlite(ByVal sql As String)
+        Process.Start("sqlite3", {Environment.GetEnvironmentVariable("DB_FILE"), sql}).WaitForExit()
+    End Sub
+
     <Fact>
-    Sub AddedVoterIsMailedALogin()
+    Sub AddedVoterIsMailedALoginAndAnUnstoredOneIsNot()
         Dim user As String = Nothing
         Add(user)
-        Dim mails = Directory.GetFiles(Environment.GetEnvironmentVariable("MAIL_DIR")).Select(AddressOf File.ReadAllText).Where(Function(m) m.Contains("X-Rcpt-Args: <" & user & "@example.com>")).ToArray()
+        Dim mails = MailsTo(user)
         Assert.Single(mails)
         Assert.Contains("Subject: Login Information", mails(0))
         Assert.Contains("User Name : <b>" & user & "</b>", mails(0))
         Assert.Matches("Password : <b>\w{6}</b>", mails(0))
+        user = Nothing
+        Sqlite("create trigger refuse before insert on voter_master begin select raise(abort, 'locked'); end")
+        Try
+            Assert.Equal(HttpStatusCode.OK, Add(user).StatusCode)
+        Finally
+            Sqlite("drop trigger refuse")
+        End Try
+        Assert.Empty(MailsTo(user))
     End Sub
 
     <Fact>
