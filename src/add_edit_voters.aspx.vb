@@ -32,7 +32,6 @@ Public Class add_edit_voters
     Protected Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
         Try
             Dim sql(5) As String
-            Dim tmp As Integer = 0
             Dim mesg_body As String
             sql(1) = " insert into voter_master (voter_user_name,voter_name,voter_email_id,voter_pin) values(?,?,?,?)"
             sql(2) = " update voter_master set voter_user_name=?,voter_name=?,voter_email_id=? where voter_id=?"
@@ -77,7 +76,7 @@ Public Class add_edit_voters
                 End If
             End If
         Catch ex As Exception
-            Response.Write("<!--" & ex.Message.ToString() & "-->")
+            Response.Write("<!--" & ex.Message & "-->")
         End Try
     End Sub
 
